@@ -455,7 +455,12 @@ Public Class Connect
         If Not m_blnInit Then InitHandler()
 
         'Create an explorer wrapper if we are initialized
-        If m_blnInit Then AddExpl(Explorer)
+        'and hook what OnConnection left unhooked when Outlook started with no explorer
+        If m_blnInit Then
+            AddExpl(Explorer)
+            m_objNS = m_objOutlook.GetNamespace("MAPI")
+            m_colInspectors = m_objOutlook.Inspectors
+        End If
     End Sub
 
     Private Sub m_olExplorer_Close() Handles m_olExplorer.Close

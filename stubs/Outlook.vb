@@ -1,0 +1,258 @@
+' Stand-in for Outlook 2007 (Microsoft.Office.Interop.Outlook): its objects, with the host's part,
+' loading an add-in by ProgId, opening and closing windows and raising their events, showing the
+' compose ribbon and form regions, and the options and folder-properties pages.
+Imports Extensibility
+Imports Microsoft.Office.Core
+
+Namespace Global.Microsoft.Office.Interop.Outlook
+
+    Public Enum OlBodyFormat
+        olFormatPlain = 1
+        olFormatHTML = 2
+        olFormatRichText = 3
+    End Enum
+
+    Public Enum OlFormRegionMode
+        olFormRegionCompose = 1
+    End Enum
+
+    Public Enum OlFormRegionSize
+        olFormRegionTypeAdjoining = 1
+    End Enum
+
+    Public Enum OlFormRegionIcon
+        olFormRegionIconDefault = 1
+    End Enum
+
+    Public Class Application
+        Public Event OptionsPagesAdd(ByVal Pages As PropertyPages)
+
+        Public Property Version As String = "12.0.0.0"
+        Public ReadOnly Property Explorers As New Explorers
+        Public ReadOnly Property Inspectors As Inspectors
+        Private ReadOnly m_objNS As New [NameSpace]
+        Private ReadOnly m_colAddIns As New List(Of COMAddIn)
+
+        Public Sub New()
+            Inspectors = New Inspectors(Me)
+        End Sub
+
+        Public Function GetNamespace(ByVal Type As String) As [NameSpace]
+            Return m_objNS
+        End Function
+
+        Public Function ActiveExplorer() As Explorer
+            Return Explorers.Newest
+        End Function
+
+        Public Function ActiveInspector() As Inspector
+            Return Inspectors.Newest
+        End Function
+
+        ''' <summary>Host's part: creates the add-in by ProgId and connects it at startup.</summary>
+        Public Function LoadAddIn(ByVal ProgId As String, ByVal ParamArray FormRegions As String()) As COMAddIn
+            Dim addIn As New COMAddIn(ProgId, FormRegions)
+            Dim custom As Array = New Object() {}
+            m_colAddIns.Add(addIn)
+            DirectCast(addIn.Instance, IDTExtensibility2).OnConnection(Me, ext_ConnectMode.ext_cm_Startup, addIn, custom)
+            TryCast(addIn.Instance, ICustomTaskPaneConsumer)?.CTPFactoryAvailable(New CTPFactory)
+            DirectCast(addIn.Instance, IDTExtensibility2).OnStartupComplete(custom)
+            Return addIn
+        End Function
+
+        ''' <summary>Host's part, after NewInspector for a mail: the compose ribbon (once per add-in) and the registered form regions.</summary>
+        Friend Sub ShowCompose(ByVal Inspector As Inspector)
+            For Each addIn As COMAddIn In m_colAddIns
+                Dim ribbonUser As IRibbonExtensibility = TryCast(addIn.Instance, IRibbonExtensibility)
+                If ribbonUser IsNot Nothing AndAlso Not addIn.RibbonAsked Then
+                    addIn.RibbonAsked = True
+                    Dim xml As String = ribbonUser.GetCustomUI("Microsoft.Outlook.Mail.Compose")
+                    If xml <> "" Then
+                        addIn.Ribbon = New RibbonUI(addIn.Instance, xml)
+                        If addIn.Ribbon.OnLoad IsNot Nothing Then CallByName(addIn.Instance, addIn.Ribbon.OnLoad, CallType.Method, addIn.Ribbon)
+                    End If
+                End If
+                Dim regionUser As FormRegionStartup = TryCast(addIn.Instance, FormRegionStartup)
+                If regionUser Is Nothing Then Continue For
+                For Each name As String In addIn.FormRegions
+                    If regionUser.GetFormRegionStorage(name, Inspector.CurrentItem, 0, OlFormRegionMode.olFormRegionCompose, OlFormRegionSize.olFormRegionTypeAdjoining) IsNot Nothing Then
+                        regionUser.BeforeFormRegionShow(New FormRegion(Inspector))
+                    End If
+                Next
+            Next
+        End Sub
+
+        ''' <summary>Host's part: the Tools > Options dialog asks the add-ins for pages.</summary>
+        Public Function ShowOptions() As PropertyPages
+            Dim pages As New PropertyPages
+            RaiseEvent OptionsPagesAdd(pages)
+            Return pages
+        End Function
+
+        ''' <summary>Host's part: Outlook quits and disconnects every add-in.</summary>
+        Public Sub Quit()
+            Dim custom As Array = New Object() {}
+            For Each addIn As COMAddIn In m_colAddIns
+                DirectCast(addIn.Instance, IDTExtensibility2).OnBeginShutdown(custom)
+                DirectCast(addIn.Instance, IDTExtensibility2).OnDisconnection(ext_DisconnectMode.ext_dm_HostShutdown, custom)
+            Next
+            m_colAddIns.Clear()
+        End Sub
+    End Class
+
+    Public Class [NameSpace]
+        Public Event OptionsPagesAdd(ByVal Pages As PropertyPages, ByVal Folder As MAPIFolder)
+
+        ''' <summary>Host's part: a folder's properties dialog asks the add-ins for pages.</summary>
+        Public Function ShowFolderProperties(ByVal Folder As MAPIFolder) As PropertyPages
+            Dim pages As New PropertyPages
+            RaiseEvent OptionsPagesAdd(pages, Folder)
+            Return pages
+        End Function
+    End Class
+
+    Public Class MAPIFolder
+        Public Property Name As String
+    End Class
+
+    Public Class PropertyPages
+        Public ReadOnly Pages As New List(Of Object)
+        Public ReadOnly Titles As New List(Of String)
+
+        Public Sub Add(ByVal Page As Object, ByVal Title As String)
+            Pages.Add(Page)
+            Titles.Add(Title)
+        End Sub
+    End Class
+
+    ''' <summary>Implemented by an add-in's options page; the stand-in's dialogs call none of its members.</summary>
+    Public Interface PropertyPage
+    End Interface
+
+    Public Class Explorers
+        Public Event NewExplorer(ByVal Explorer As Explorer)
+        Private ReadOnly m_colWindows As New List(Of Explorer)
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return m_colWindows.Count
+            End Get
+        End Property
+
+        Public Function Item(ByVal Index As Integer) As Explorer
+            Return m_colWindows(Index - 1)
+        End Function
+
+        Friend Function Newest() As Explorer
+            Return m_colWindows.LastOrDefault()
+        End Function
+
+        ''' <summary>Host's part: opens an explorer window.</summary>
+        Public Function Add() As Explorer
+            Dim expl As New Explorer(m_colWindows)
+            m_colWindows.Add(expl)
+            RaiseEvent NewExplorer(expl)
+            Return expl
+        End Function
+    End Class
+
+    Public Class Explorer
+        Public Event Close()
+        Public ReadOnly Property CommandBars As New CommandBars
+        Private ReadOnly m_colWindows As List(Of Explorer)
+
+        Friend Sub New(ByVal Windows As List(Of Explorer))
+            m_colWindows = Windows
+        End Sub
+
+        ''' <summary>Host's part: the window leaves its collection, then Close is raised.</summary>
+        Public Sub CloseWindow()
+            m_colWindows.Remove(Me)
+            RaiseEvent Close()
+        End Sub
+    End Class
+
+    Public Class Inspectors
+        Public Event NewInspector(ByVal Inspector As Inspector)
+        Private ReadOnly m_colWindows As New List(Of Inspector)
+        Private ReadOnly m_objApp As Application
+
+        Friend Sub New(ByVal App As Application)
+            m_objApp = App
+        End Sub
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return m_colWindows.Count
+            End Get
+        End Property
+
+        Public Function Item(ByVal Index As Integer) As Inspector
+            Return m_colWindows(Index - 1)
+        End Function
+
+        Friend Function Newest() As Inspector
+            Return m_colWindows.LastOrDefault()
+        End Function
+
+        ''' <summary>Host's part: opens a window on the item.</summary>
+        Public Function Add(ByVal Item As Object) As Inspector
+            Dim insp As New Inspector(m_colWindows, Item)
+            m_colWindows.Add(insp)
+            RaiseEvent NewInspector(insp)
+            If TypeOf Item Is MailItem Then m_objApp.ShowCompose(insp)
+            Return insp
+        End Function
+    End Class
+
+    Public Class Inspector
+        Public Event Close()
+        Public ReadOnly Property CurrentItem As Object
+        Private ReadOnly m_colWindows As List(Of Inspector)
+
+        Friend Sub New(ByVal Windows As List(Of Inspector), ByVal Item As Object)
+            m_colWindows = Windows
+            CurrentItem = Item
+        End Sub
+
+        ''' <summary>Host's part: the window leaves its collection, then Close is raised.</summary>
+        Public Sub CloseWindow()
+            m_colWindows.Remove(Me)
+            RaiseEvent Close()
+        End Sub
+    End Class
+
+    Public Class MailItem
+        Public Event PropertyChange(ByVal Name As String)
+        Private m_Format As OlBodyFormat = OlBodyFormat.olFormatHTML
+
+        Public Property BodyFormat As OlBodyFormat
+            Get
+                Return m_Format
+            End Get
+            Set(ByVal value As OlBodyFormat)
+                m_Format = value
+                RaiseEvent PropertyChange("BodyFormat")
+            End Set
+        End Property
+    End Class
+
+    Public Class NoteItem
+    End Class
+
+    Public Class FormRegion
+        Public ReadOnly Property Inspector As Inspector
+
+        Friend Sub New(ByVal Inspector As Inspector)
+            Me.Inspector = Inspector
+        End Sub
+    End Class
+
+    Public Interface FormRegionStartup
+        Function GetFormRegionStorage(ByVal FormRegionName As String, ByVal Item As Object, ByVal LCID As Integer, ByVal FormRegionMode As OlFormRegionMode, ByVal FormRegionSize As OlFormRegionSize) As Object
+        Sub BeforeFormRegionShow(ByVal FormRegion As FormRegion)
+        Function GetFormRegionManifest(ByVal FormRegionName As String, ByVal LCID As Integer) As Object
+        Function GetFormRegionIcon(ByVal FormRegionName As String, ByVal LCID As Integer, ByVal Icon As OlFormRegionIcon) As Object
+    End Interface
+
+End Namespace
