@@ -82,23 +82,23 @@ Namespace Global.Microsoft.Office.Core
             Invalidated.Add(ControlID)
         End Sub
 
-        Private Function Callback(ByVal Id As String, ByVal Name As String) As String
-            Dim el As XElement = m_xmlUI.Descendants().First(Function(e) CStr(e.Attribute("id")) = Id)
-            Return CStr(el.Attribute(Name))
+        Private Function Element(ByVal Id As String) As XElement
+            Return m_xmlUI.Descendants().First(Function(e) CStr(e.Attribute("id")) = Id)
         End Function
 
         ''' <summary>Calls the control's getX callback, e.g. Ask("VB1", "getLabel", inspector).</summary>
         Public Function Ask(ByVal Id As String, ByVal GetCallback As String, ByVal Window As Object) As Object
-            Return CallByName(m_objAddIn, Callback(Id, GetCallback), CallType.Method, New RibbonControl(Id, Window))
+            Return CallByName(m_objAddIn, CStr(Element(Id).Attribute(GetCallback)), CallType.Method, New RibbonControl(Id, Window))
         End Function
 
-        ''' <summary>A toggle gets onAction(control, Not getPressed), any other control onAction(control).</summary>
+        ''' <summary>A toggle button gets onAction(control, Not getPressed), any other control onAction(control).</summary>
         Public Sub Click(ByVal Id As String, ByVal Window As Object)
+            Dim el As XElement = Element(Id)
             Dim control As New RibbonControl(Id, Window)
-            If Callback(Id, "getPressed") Is Nothing Then
-                CallByName(m_objAddIn, Callback(Id, "onAction"), CallType.Method, control)
+            If el.Name.LocalName = "toggleButton" Then
+                CallByName(m_objAddIn, CStr(el.Attribute("onAction")), CallType.Method, control, Not CBool(Ask(Id, "getPressed", Window)))
             Else
-                CallByName(m_objAddIn, Callback(Id, "onAction"), CallType.Method, control, Not CBool(Ask(Id, "getPressed", Window)))
+                CallByName(m_objAddIn, CStr(el.Attribute("onAction")), CallType.Method, control)
             End If
         End Sub
     End Class

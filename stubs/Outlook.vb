@@ -129,9 +129,19 @@ Namespace Global.Microsoft.Office.Interop.Outlook
     Public Interface PropertyPage
     End Interface
 
-    Public Class Explorers
-        Public Event NewExplorer(ByVal Explorer As Explorer)
-        Private ReadOnly m_colWindows As New List(Of Explorer)
+    ''' <summary>An open window. Host's part: closing it (it leaves its collection, then Close is raised).</summary>
+    Public MustInherit Class Window
+        Public Event Close()
+        Friend Windows As IList
+
+        Public Sub CloseWindow()
+            Windows.Remove(Me)
+            RaiseEvent Close()
+        End Sub
+    End Class
+
+    Public MustInherit Class WindowList(Of T As Window)
+        Private ReadOnly m_colWindows As New List(Of T)
 
         Public ReadOnly Property Count As Integer
             Get
@@ -139,66 +149,50 @@ Namespace Global.Microsoft.Office.Interop.Outlook
             End Get
         End Property
 
-        Public Function Item(ByVal Index As Integer) As Explorer
+        Public Function Item(ByVal Index As Integer) As T
             Return m_colWindows(Index - 1)
         End Function
 
-        Friend Function Newest() As Explorer
+        Friend Function Newest() As T
             Return m_colWindows.LastOrDefault()
         End Function
 
+        Protected Function Open(ByVal Window As T) As T
+            Window.Windows = m_colWindows
+            m_colWindows.Add(Window)
+            Return Window
+        End Function
+    End Class
+
+    Public Class Explorers
+        Inherits WindowList(Of Explorer)
+        Public Event NewExplorer(ByVal Explorer As Explorer)
+
         ''' <summary>Host's part: opens an explorer window.</summary>
         Public Function Add() As Explorer
-            Dim expl As New Explorer(m_colWindows)
-            m_colWindows.Add(expl)
+            Dim expl As Explorer = Open(New Explorer)
             RaiseEvent NewExplorer(expl)
             Return expl
         End Function
     End Class
 
     Public Class Explorer
-        Public Event Close()
+        Inherits Window
         Public ReadOnly Property CommandBars As New CommandBars
-        Private ReadOnly m_colWindows As List(Of Explorer)
-
-        Friend Sub New(ByVal Windows As List(Of Explorer))
-            m_colWindows = Windows
-        End Sub
-
-        ''' <summary>Host's part: the window leaves its collection, then Close is raised.</summary>
-        Public Sub CloseWindow()
-            m_colWindows.Remove(Me)
-            RaiseEvent Close()
-        End Sub
     End Class
 
     Public Class Inspectors
+        Inherits WindowList(Of Inspector)
         Public Event NewInspector(ByVal Inspector As Inspector)
-        Private ReadOnly m_colWindows As New List(Of Inspector)
         Private ReadOnly m_objApp As Application
 
         Friend Sub New(ByVal App As Application)
             m_objApp = App
         End Sub
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return m_colWindows.Count
-            End Get
-        End Property
-
-        Public Function Item(ByVal Index As Integer) As Inspector
-            Return m_colWindows(Index - 1)
-        End Function
-
-        Friend Function Newest() As Inspector
-            Return m_colWindows.LastOrDefault()
-        End Function
-
-        ''' <summary>Host's part: opens a window on the item.</summary>
+        ''' <summary>Host's part: opens a window on the item; a mail's gets the compose ribbon and form regions.</summary>
         Public Function Add(ByVal Item As Object) As Inspector
-            Dim insp As New Inspector(m_colWindows, Item)
-            m_colWindows.Add(insp)
+            Dim insp As Inspector = Open(New Inspector With {.CurrentItem = Item})
             RaiseEvent NewInspector(insp)
             If TypeOf Item Is MailItem Then m_objApp.ShowCompose(insp)
             Return insp
@@ -206,20 +200,8 @@ Namespace Global.Microsoft.Office.Interop.Outlook
     End Class
 
     Public Class Inspector
-        Public Event Close()
-        Public ReadOnly Property CurrentItem As Object
-        Private ReadOnly m_colWindows As List(Of Inspector)
-
-        Friend Sub New(ByVal Windows As List(Of Inspector), ByVal Item As Object)
-            m_colWindows = Windows
-            CurrentItem = Item
-        End Sub
-
-        ''' <summary>Host's part: the window leaves its collection, then Close is raised.</summary>
-        Public Sub CloseWindow()
-            m_colWindows.Remove(Me)
-            RaiseEvent Close()
-        End Sub
+        Inherits Window
+        Public Property CurrentItem As Object
     End Class
 
     Public Class MailItem

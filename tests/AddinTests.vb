@@ -37,7 +37,6 @@ Public Class AddinTests
 
     <Fact>
     Public Sub LoadsWithAnExplorerOpen()
-        m_objApp.Version = "12.0.6425.1000"
         Load()
         Assert.Equal("VBAddinTemplate.Connect", g_strProgID)
         Assert.IsType(Of Connect)(m_objAddIn.Object)
@@ -61,6 +60,7 @@ Public Class AddinTests
 
     <Fact>
     Public Sub AnInstanceThatIsNotACOMAddInTearsDown()
+        g_colExplWrap = New Collection
         Dim objConnect As New Connect
         objConnect.OnConnection(m_objApp, Extensibility.ext_ConnectMode.ext_cm_Startup, New Object, New Object() {})
         m_objApp.Explorers.Add()
