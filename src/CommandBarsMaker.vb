@@ -53,7 +53,7 @@ Public Class CommandBarsMaker
 
             If Sel1 IsNot Nothing Then
                 With Sel1
-                    ' A Nothing Tag throws here and the method returns Nothing.
+                    ' A Nothing Tag throws here; the new popup is deleted and the method returns Nothing.
                     .Tag = Tag.ToString
                     .Caption = popName
                     .Visible = Show
@@ -65,6 +65,7 @@ Public Class CommandBarsMaker
                 End With
             End If
         Catch
+            If Sel1 IsNot Nothing Then Sel1.Delete(False)
             Sel1 = Nothing
         End Try
 

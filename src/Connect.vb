@@ -68,14 +68,15 @@ Public Class Connect
                     'Make this object available to outside callers
                     addInInstance.Object = Me
 
+                    ' Hooked even with no explorer open, as a compose window may be the first.
+                    m_objNS = m_objOutlook.GetNamespace("MAPI")
+                    m_colInspectors = m_objOutlook.Inspectors
                     ' With no explorer open at startup, initialization is left to the NewExplorer
                     ' handler.
                     If m_colExplorers.Count > 0 Then
                         m_olExplorer = m_objOutlook.Explorers.Item(1)
                         InitHandler()
                         If m_blnInit Then AddExpl(m_olExplorer)
-                        m_objNS = m_objOutlook.GetNamespace("MAPI")
-                        m_colInspectors = m_objOutlook.Inspectors
                     End If
                 Catch exError As System.Exception
                     TearDown()
@@ -455,12 +456,7 @@ Public Class Connect
         If Not m_blnInit Then InitHandler()
 
         'Create an explorer wrapper if we are initialized
-        'and hook what OnConnection left unhooked when Outlook started with no explorer
-        If m_blnInit Then
-            AddExpl(Explorer)
-            m_objNS = m_objOutlook.GetNamespace("MAPI")
-            m_colInspectors = m_objOutlook.Inspectors
-        End If
+        If m_blnInit Then AddExpl(Explorer)
     End Sub
 
     Private Sub m_olExplorer_Close() Handles m_olExplorer.Close
@@ -492,10 +488,10 @@ Public Class Connect
             'Get a ref to the CTP for each inspector
             If TypeOf Inspector.CurrentItem Is MailItem Then
                 CTP = m_CTP.CreateCTP(CTP_PROGID, "Configure Settings", Inspector)
-                ' Docking is locked first, then the pane is placed on the right. It stays hidden
+                ' The pane is placed on the right, then docking is locked. It stays hidden
                 ' until the VB6 button is pressed.
-                CTP.DockPositionRestrict = MsoCTPDockPositionRestrict.msoCTPDockPositionRestrictNoChange
                 CTP.DockPosition = MsoCTPDockPosition.msoCTPDockPositionRight
+                CTP.DockPositionRestrict = MsoCTPDockPositionRestrict.msoCTPDockPositionRestrictNoChange
                 CTP.Visible = False
             Else
                 CTP = Nothing
@@ -518,17 +514,17 @@ Public Class Connect
             m_olInspector = m_objOutlook.ActiveInspector()
         Catch oError As System.Exception
             MessageBox.Show(oError.Message)
-            'Close event occurs before the inspector is removed from 
-            'the collection. Therefore, if us=nothing and inspectorcount=0
-            'and explorercount=0 then outlook must be closing
-            If m_olInspector Is Nothing Then
-                ' Needs both no active inspector and no explorer before tearing down, mirroring
-                ' the explorer close handler.
-                If m_objOutlook.Explorers.Count = 0 Then
-                    If m_blnTeardown = False Then TearDown()
-                End If
-            End If
         End Try
+        'Close event occurs before the inspector is removed from 
+        'the collection. Therefore, if us=nothing and inspectorcount=0
+        'and explorercount=0 then outlook must be closing
+        If m_olInspector Is Nothing Then
+            ' Needs both no active inspector and no explorer before tearing down, mirroring
+            ' the explorer close handler.
+            If m_objOutlook.Explorers.Count = 0 Then
+                If m_blnTeardown = False Then TearDown()
+            End If
+        End If
     End Sub
 
 

@@ -141,6 +141,7 @@ Namespace Global.Microsoft.Office.Core
                 Return m_Dock
             End Get
             Set(ByVal value As MsoCTPDockPosition)
+                If DockPositionRestrict = MsoCTPDockPositionRestrict.msoCTPDockPositionRestrictNoChange Then Throw New System.Runtime.InteropServices.COMException("The dock position is restricted to no change.")
                 m_Dock = value
                 RaiseEvent DockPositionStateChange(Me)
             End Set

@@ -68,8 +68,10 @@ Public Class AddinTests
     End Sub
 
     <Fact>
-    Public Sub AnExplorerOpenedLaterIsWrappedAndHooksInspectors()
+    Public Sub WindowsOpenedWithNoExplorerAtStartupAreWrapped()
         Load(False)
+        Dim first As Outlook.Inspector = OpenMail()
+        Assert.Same(first, Wrapper(first).Inspector)
         Dim intBefore As Integer = If(g_colExplWrap Is Nothing, 0, g_colExplWrap.Count)
         m_objApp.Explorers.Add()
         Assert.Equal(intBefore + 1, g_colExplWrap.Count)
