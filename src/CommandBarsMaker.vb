@@ -98,8 +98,7 @@ Public Class CommandBarsMaker
             System.Diagnostics.Debug.WriteLine(ex.Message)
 
         End Try
-        Dim lType As Object = office.MsoControlType.msoControlButton
-        Sel2 = TryCast(Bar.Controls.Add(lType, , , , True), office.CommandBarButton)
+        Sel2 = TryCast(Bar.Controls.Add(office.MsoControlType.msoControlButton, , , , True), office.CommandBarButton)
 
         If Sel2 IsNot Nothing Then
             With Sel2
@@ -136,8 +135,7 @@ Public Class CommandBarsMaker
             System.Diagnostics.Debug.WriteLine(ex.Message)
 
         End Try
-        Dim lType As Object = office.MsoControlType.msoControlComboBox
-        Sel2 = TryCast(Bar.Controls.Add(lType, , , , True), office.CommandBarComboBox)
+        Sel2 = TryCast(Bar.Controls.Add(office.MsoControlType.msoControlComboBox, , , , True), office.CommandBarComboBox)
 
         If Sel2 IsNot Nothing Then
             With Sel2

@@ -205,7 +205,7 @@ Public Class Connect
                             WR.HTML = True
                             WR.PT = False
                             WR.RTF = False
-                            DirectCast(WR.MailItem, Outlook.MailItem).BodyFormat = Outlook.OlBodyFormat.olFormatHTML
+                            WR.MailItem.BodyFormat = Outlook.OlBodyFormat.olFormatHTML
                             m_Ribbon.InvalidateControl("VB1")
                             m_Ribbon.InvalidateControl("VB2")
                             m_Ribbon.InvalidateControl("VB3")
@@ -213,7 +213,7 @@ Public Class Connect
                             WR.PT = True
                             WR.HTML = False
                             WR.RTF = False
-                            DirectCast(WR.MailItem, Outlook.MailItem).BodyFormat = Outlook.OlBodyFormat.olFormatPlain
+                            WR.MailItem.BodyFormat = Outlook.OlBodyFormat.olFormatPlain
                             m_Ribbon.InvalidateControl("VB1")
                             m_Ribbon.InvalidateControl("VB2")
                             m_Ribbon.InvalidateControl("VB3")
@@ -221,7 +221,7 @@ Public Class Connect
                             WR.RTF = True
                             WR.HTML = False
                             WR.PT = False
-                            DirectCast(WR.MailItem, Outlook.MailItem).BodyFormat = Outlook.OlBodyFormat.olFormatRichText
+                            WR.MailItem.BodyFormat = Outlook.OlBodyFormat.olFormatRichText
                             m_Ribbon.InvalidateControl("VB1")
                             m_Ribbon.InvalidateControl("VB2")
                             m_Ribbon.InvalidateControl("VB3")
@@ -301,16 +301,12 @@ Public Class Connect
 
     Public Function VB_GetLabel(ByVal control As Office.IRibbonControl) As String
         Debug.Print("VB_GetLabel")
-        Dim txtLabel As String
-        txtLabel = "Control_" & control.Id
-        Return txtLabel
+        Return "Control_" & control.Id
     End Function
 
     Public Function VB_GetSuperTip(ByVal control As Office.IRibbonControl) As String
         Debug.Print("VB_GetSuperTip")
-        Dim txtTip As String
-        txtTip = "Tip_" & control.Id
-        Return txtTip
+        Return "Tip_" & control.Id
     End Function
 
     ''' <summary>
