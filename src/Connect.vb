@@ -22,7 +22,7 @@ Public Class Connect
     Private m_blnTeardown As Boolean
     Private m_blnInit As Boolean
     Private m_Ribbon As Office.IRibbonUI
-    Private m_CTP As ICTPFactory
+    Private m_CTPFactory As ICTPFactory
     Private WithEvents CTP As Microsoft.Office.Core.CustomTaskPane
     Private Const CTP_PROGID As String = "VBAddinTemplate.EmailTaskPane"
     Private Const TIME_TRAVEL_FORM_REGION As String = "TimeTravel"
@@ -146,7 +146,7 @@ Public Class Connect
         WR = Nothing
     End Sub
     Public Sub CTPFactoryAvailable(ByVal CTPFactoryInst As Microsoft.Office.Core.ICTPFactory) Implements Microsoft.Office.Core.ICustomTaskPaneConsumer.CTPFactoryAvailable
-        m_CTP = CTPFactoryInst
+        m_CTPFactory = CTPFactoryInst
     End Sub
 
     ''' <summary>
@@ -412,8 +412,8 @@ Public Class Connect
                 'Free ref to the ribbon object
                 m_Ribbon = Nothing
 
-                'Free ref to custom task pane
-                m_CTP = Nothing
+                'Free refs to the task pane factory and the custom task pane
+                m_CTPFactory = Nothing
                 CTP = Nothing
 
                 m_FormRegion = Nothing
@@ -483,7 +483,7 @@ Public Class Connect
             m_olInspector = Inspector
             'Get a ref to the CTP for each inspector
             If TypeOf Inspector.CurrentItem Is MailItem Then
-                CTP = m_CTP.CreateCTP(CTP_PROGID, "Configure Settings", Inspector)
+                CTP = m_CTPFactory.CreateCTP(CTP_PROGID, "Configure Settings", Inspector)
                 ' The pane is placed on the right, then docking is locked. It stays hidden
                 ' until the VB6 button is pressed.
                 CTP.DockPosition = MsoCTPDockPosition.msoCTPDockPositionRight
